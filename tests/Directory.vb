@@ -1,0 +1,111 @@
+Imports System.IO
+Imports System.Threading
+Imports Novell.Directory.Ldap
+
+' Starts the local directory (stubs/slapd.sh) for every test and stops it after them.
+Public Class DirectoryFixture
+    Implements IDisposable
+    Private Shared ReadOnly Script As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/slapd.sh")
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("LDAP_SERVER", "127.0.0.1:10389")
+        Process.Start("/bin/sh", Script).WaitForExit()
+        For i As Integer = 1 To 50
+            Try
+                Ldap.Entry("DC=galdadex,DC=local")
+                Exit For
+            Catch e As Exception
+                Thread.Sleep(100)
+            End Try
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Process.Start("/bin/sh", Script & " stop").WaitForExit()
+    End Sub
+End Class
+
+<CollectionDefinition("directory")>
+Public Class DirectoryCollection
+    Implements ICollectionFixture(Of DirectoryFixture)
+End Class
+
+' Reads the directory over LDAP, beside the code under test.
+Public Module Ldap
+    Public Const Users As String = "CN=Users,DC=galdadex,DC=local"
+
+    Public Function Connect() As LdapConnection
+        Dim c As New LdapConnection()
+        c.Connect("127.0.0.1", 10389)
+        Return c
+    End Function
+
+    ' The entry, or Nothing when there is none.
+    Public Function Entry(dn As String) As LdapEntry
+        Dim c As LdapConnection = Connect()
+        Try
+            Return c.Read(dn)
+        Catch e As LdapException When e.ResultCode = LdapException.NO_SUCH_OBJECT
+            Return Nothing
+        Finally
+            c.Disconnect()
+        End Try
+    End Function
+
+    Public Function Value(dn As String, name As String) As String
+        Dim a As LdapAttribute = Entry(dn).getAttribute(name)
+        Return If(a Is Nothing, Nothing, a.StringValue)
+    End Function
+
+    Public Function Bytes(dn As String, name As String) As Byte()
+        Return DirectCast(CObj(Entry(dn).getAttribute(name).ByteValue), Byte())
+    End Function
+
+    Public Function Values(dn As String, name As String) As String()
+        Dim a As LdapAttribute = Entry(dn).getAttribute(name)
+        Return If(a Is Nothing, New String() {}, a.StringValueArray)
+    End Function
+
+    Public Function UserDn(name As String) As String
+        Return "CN=" & name & "," & Users
+    End Function
+
+    Public Sub AddUser(name As String, ParamArray attributes As String())
+        Dim c As LdapConnection = Connect()
+        Dim attrs As New LdapAttributeSet()
+        attrs.Add(New LdapAttribute("objectClass", "user"))
+        attrs.Add(New LdapAttribute("cn", name))
+        attrs.Add(New LdapAttribute("sAMAccountName", name))
+        For i As Integer = 0 To attributes.Length - 1 Step 2
+            attrs.Add(New LdapAttribute(attributes(i), attributes(i + 1)))
+        Next
+        c.Add(New LdapEntry(UserDn(name), attrs))
+        c.Disconnect()
+    End Sub
+
+    ' A bind with the password succeeds.
+    Public Function CanBind(dn As String, password As String) As Boolean
+        Dim c As LdapConnection = Connect()
+        Try
+            c.Bind(3, dn, password)
+            Return True
+        Catch e As LdapException
+            Return False
+        Finally
+            c.Disconnect()
+        End Try
+    End Function
+
+    ' What the code writes to the console while action runs.
+    Public Function Output(action As Action) As String
+        Dim before As TextWriter = Console.Out
+        Dim text As New StringWriter()
+        Console.SetOut(text)
+        Try
+            action()
+        Finally
+            Console.SetOut(before)
+        End Try
+        Return text.ToString()
+    End Function
+End Module
