@@ -38,7 +38,8 @@ Namespace System.DirectoryServices
 
         ' A value as ADSI types it by its attribute's syntax: Integer, Boolean, Byte() or String.
         Function Typed(name As String, value As SByte()) As Object
-            Dim bytes() As Byte = DirectCast(CObj(value), Byte())
+            Dim bytes(value.Length - 1) As Byte
+            Buffer.BlockCopy(value, 0, bytes, 0, value.Length)
             Dim text As String = Encoding.UTF8.GetString(bytes)
             Dim attribute As LdapAttributeSchema = schema.getAttributeSchema(name)
             Select Case If(attribute Is Nothing, "", attribute.SyntaxString)
@@ -57,7 +58,10 @@ Namespace System.DirectoryServices
             Dim result As New LdapAttribute(name)
             For Each value As Object In values
                 If TypeOf value Is Byte() Then
-                    result.addValue(DirectCast(value, SByte()))
+                    Dim bytes() As Byte = DirectCast(value, Byte())
+                    Dim signed(bytes.Length - 1) As SByte
+                    Buffer.BlockCopy(bytes, 0, signed, 0, bytes.Length)
+                    result.addValue(signed)
                 ElseIf TypeOf value Is Boolean Then
                     result.addValue(If(CBool(value), "TRUE", "FALSE"))
                 Else

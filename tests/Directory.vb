@@ -58,7 +58,10 @@ Public Module Ldap
     End Function
 
     Public Function Bytes(dn As String, name As String) As Byte()
-        Return DirectCast(CObj(Entry(dn).getAttribute(name).ByteValue), Byte())
+        Dim value As SByte() = Entry(dn).getAttribute(name).ByteValue
+        Dim result(value.Length - 1) As Byte
+        Buffer.BlockCopy(value, 0, result, 0, value.Length)
+        Return result
     End Function
 
     Public Function Values(dn As String, name As String) As String()
