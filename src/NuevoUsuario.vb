@@ -96,7 +96,7 @@ Public Class NuevoUsuario
     Private Sub BackButton_Click(sender As Object, e As EventArgs) Handles BackButton.Click
         If PasswordPanel.Visible = True Then 'Pasar al panel de Nombre, Lastname...
             PasswordPanel.Dock = DockStyle.None
-            NamePanel.Dock = DockStyle.Fill
+            NamePanel.Dock = DockStyle.None
             PasswordPanel.Visible = False
             NamePanel.Visible = True
             BackButton.Enabled = False

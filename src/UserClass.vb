@@ -606,7 +606,7 @@ Public Class UserClass
 
         ' An empty string comes back when no mailbox store is found, and it is then written to
         ' HomeMDB as it is.
-        Dim mdb As String = FindAnyMDB(domainServer)
+        Dim mdb As String = FindAnyMDB(domainServer.Substring(1))
 
         im.Properties("HomeMDB").Value = mdb
         im.Properties("mailNickname").Value = Alias1

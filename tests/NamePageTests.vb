@@ -39,6 +39,7 @@ Public Class NamePageTests
                  Click(form, "BackButton")
                  Assert.True(Field(Of Panel)(form, "NamePanel").Visible)
                  Assert.False(Field(Of Button)(form, "BackButton").Enabled)
+                 Assert.False(Field(Of Panel)(form, "NamePanel").Bounds.IntersectsWith(Field(Of Button)(form, "NextButton").Bounds))
                  form.Close()
              End Sub)
     End Sub
