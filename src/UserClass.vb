@@ -604,9 +604,9 @@ Public Class UserClass
         Dim im As New DirectoryEntry("LDAP://CN=" & UserName & ";CN=Users;DC=galdadex;DC=local")
         Dim Alias1 As String = UserName
 
-        ' An empty string comes back when no mailbox store is found, and it is then written to
-        ' HomeMDB as it is.
-        Dim mdb As String = FindAnyMDB(domainServer.Substring(1))
+        ' The mailbox stores live in the configuration naming context. An empty string comes back
+        ' when no mailbox store is found, and it is then written to HomeMDB as it is.
+        Dim mdb As String = FindAnyMDB("CN=Configuration" & domainServer)
 
         im.Properties("HomeMDB").Value = mdb
         im.Properties("mailNickname").Value = Alias1

@@ -19,8 +19,8 @@ Public Class WizardTests
 
     <Fact>
     Public Sub FindAnyMDBGivesTheFirstStoreOrNothing()
-        Assert.Equal(Store, New UserClass().FindAnyMDB("DC=galdadex,DC=local"), ignoreCase:=True)
-        Assert.Equal("", New UserClass().FindAnyMDB("CN=Users,DC=galdadex,DC=local"))
+        Assert.Equal(Store, New UserClass().FindAnyMDB("CN=Configuration,DC=galdadex,DC=local"), ignoreCase:=True)
+        Assert.Equal("", New UserClass().FindAnyMDB("DC=galdadex,DC=local"))
     End Sub
 
     <Fact>
