@@ -50,8 +50,12 @@ Public Class UserClass
         dsearch.SearchRoot = entry
         dsearch.Filter = "(&(objectClass=user) (cn=" & EscapeLdapFilter(UserName) & "))"
         Dim results As SearchResultCollection = dsearch.FindAll
+        Dim count As Integer = results.Count
+        results.Dispose()
+        dsearch.Dispose()
+        entry.Close()
 
-        If results.Count = 0 Then
+        If count = 0 Then
             Return False
         Else
             Return True
@@ -539,9 +543,7 @@ Public Class UserClass
             Dim val As Integer = userEntry.Properties("userAccountControl").Value
             userEntry.Properties("userAccountControl").Value = val Or &H1
             userEntry.CommitChanges()
-            ' Both writes start from the val read once at the top. The second write therefore
-            ' replaces the first one instead of adding to it.
-            userEntry.Properties("userAccountControl").Value = val And Not &H2
+            userEntry.Properties("userAccountControl").Value = (val Or &H1) And Not &H2
             'ADS_UF_ACCOUNTDISABLE Property Flag
             userEntry.CommitChanges()
 
@@ -638,7 +640,12 @@ Public Class UserClass
 
 
 
-        objRecordSet = objCommand.Execute
+        Try
+            objRecordSet = objCommand.Execute
+        Catch
+            objConnection.Close()
+            Throw
+        End Try
         If Not objRecordSet.EOF Then
             objRecordSet.MoveFirst()
             FindAnyMDB = CStr(objRecordSet.Fields("ADsPath").Value)
@@ -752,10 +759,12 @@ Public Class UserClass
             Else
                 Console.WriteLine("El usuario introducido no dispone de cuenta de correo")
             End If
+            userEntry.Close()
         Else
             Console.WriteLine("El usuario introducido no existe")
 
         End If
+        user1.Close()
 
 
 
@@ -774,6 +783,8 @@ Public Class UserClass
         dsearch.Filter = "(&(objectClass=user) (cn=" & EscapeLdapFilter(UserName) & "))"
         Dim results As SearchResultCollection = dsearch.FindAll
         Dim user As New DirectoryEntry(results(0).Path)
+        results.Dispose()
+        entry.Close()
         Return user
 
     End Function

@@ -36,6 +36,10 @@ Namespace System.DirectoryServices
             Dim found As SearchResultCollection = FindAll()
             Return If(found.Count > 0, found(0), Nothing)
         End Function
+
+        ' FindAll reads every result at once, so nothing is left open to release.
+        Public Sub Dispose()
+        End Sub
     End Class
 
     Public Class SearchResult
@@ -48,9 +52,13 @@ Namespace System.DirectoryServices
 
     Public Class SearchResultCollection
         Inherits ReadOnlyCollection(Of SearchResult)
+        Implements IDisposable
 
         Friend Sub New(results As IList(Of SearchResult))
             MyBase.New(results)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 End Namespace

@@ -14,7 +14,7 @@ Public Class WizardTests
         Assert.Equal("Ana", Value(dn, "givenName"))
         Assert.Equal("anaM@galdadex.local", Value(dn, "userPrincipalName"))
         Assert.True(CanBind(dn, "Secreto1"))
-        Assert.Equal("0", Value(dn, "userAccountControl"))
+        Assert.Equal("1", Value(dn, "userAccountControl"))
     End Sub
 
     <Fact>
@@ -71,7 +71,7 @@ Public Class WizardTests
         Dim dn = UserDn("anaP")
         Assert.True(CanBind(dn, "Secreto1"))
         Assert.Equal(16, Bytes(dn, "msExchMailboxGuid").Length)
-        Assert.Equal(2, CInt(Value(dn, "userAccountControl")))
+        Assert.Equal(3, CInt(Value(dn, "userAccountControl")))
         Assert.Null(Value(dn, "pwdLastSet"))
         Dim sd As New CommonSecurityDescriptor(True, True, Bytes(dn, "nTSecurityDescriptor"), 0)
         Assert.Equal(2, sd.DiscretionaryAcl.OfType(Of ObjectAce)().Count(Function(a) a.AceQualifier = AceQualifier.AccessDenied))
