@@ -34,21 +34,24 @@ End Class
 Public Module Ldap
     Public Const Users As String = "CN=Users,DC=galdadex,DC=local"
 
+    Private connection As LdapConnection
+
+    ' One connection for all: a disconnect aborts the client's reader thread, which Mono may not survive.
     Public Function Connect() As LdapConnection
-        Dim c As New LdapConnection()
-        c.Connect("127.0.0.1", 10389)
-        Return c
+        If connection Is Nothing Then
+            Dim c As New LdapConnection()
+            c.Connect("127.0.0.1", 10389)
+            connection = c
+        End If
+        Return connection
     End Function
 
     ' The entry, or Nothing when there is none.
     Public Function Entry(dn As String) As LdapEntry
-        Dim c As LdapConnection = Connect()
         Try
-            Return c.Read(dn)
+            Return Connect().Read(dn)
         Catch e As LdapException When e.ResultCode = LdapException.NO_SUCH_OBJECT
             Return Nothing
-        Finally
-            c.Disconnect()
         End Try
     End Function
 
@@ -74,7 +77,6 @@ Public Module Ldap
     End Function
 
     Public Sub AddUser(name As String, ParamArray attributes As String())
-        Dim c As LdapConnection = Connect()
         Dim attrs As New LdapAttributeSet()
         attrs.Add(New LdapAttribute("objectClass", "user"))
         attrs.Add(New LdapAttribute("cn", name))
@@ -82,20 +84,18 @@ Public Module Ldap
         For i As Integer = 0 To attributes.Length - 1 Step 2
             attrs.Add(New LdapAttribute(attributes(i), attributes(i + 1)))
         Next
-        c.Add(New LdapEntry(UserDn(name), attrs))
-        c.Disconnect()
+        Connect().Add(New LdapEntry(UserDn(name), attrs))
     End Sub
 
-    ' A bind with the password succeeds.
+    ' A bind with the password succeeds; the connection is anonymous again after.
     Public Function CanBind(dn As String, password As String) As Boolean
-        Dim c As LdapConnection = Connect()
         Try
-            c.Bind(3, dn, password)
+            Connect().Bind(3, dn, password)
             Return True
         Catch e As LdapException
             Return False
         Finally
-            c.Disconnect()
+            Connect().Bind(3, "", "")
         End Try
     End Function
 
