@@ -796,27 +796,27 @@ Public Class UserClass
     ''' </summary>
     Public Shared Sub DenyChangePassword(ByVal user As DirectoryEntry)
 
-        Dim changePasswordDenyACE As ActiveDirectoryAccessRule
-        Dim changePasswordAllowACE As ActiveDirectoryAccessRule
+        Dim changePasswordAllowEveryoneACE As ActiveDirectoryAccessRule
+        Dim changePasswordAllowSelfACE As ActiveDirectoryAccessRule
         ' Every rule below targets this one extended right.
         Dim cpGuid As Guid = New Guid("{AB721A53-1E2F-11D0-9819-00AA0040529B}")
-        Dim cpDendAll As ActiveDirectoryAccessRule
-        Dim cpDendSelf As ActiveDirectoryAccessRule
+        Dim changePasswordDenyEveryoneACE As ActiveDirectoryAccessRule
+        Dim changePasswordDenySelfACE As ActiveDirectoryAccessRule
         Dim adsec As ActiveDirectorySecurity = user.ObjectSecurity()
-        Dim denyAll As New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.WorldSid, Nothing)
-        Dim denySelf As New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.SelfSid, Nothing)
-        changePasswordDenyACE = New ActiveDirectoryAccessRule(denyAll, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Allow, cpGuid)
-        cpDendAll = New ActiveDirectoryAccessRule(denyAll, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Deny, cpGuid)
-        changePasswordAllowACE = New ActiveDirectoryAccessRule(denySelf, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Allow, cpGuid)
-        cpDendSelf = New ActiveDirectoryAccessRule(denySelf, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Deny, cpGuid)
+        Dim everyone As New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.WorldSid, Nothing)
+        Dim self As New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.SelfSid, Nothing)
+        changePasswordAllowEveryoneACE = New ActiveDirectoryAccessRule(everyone, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Allow, cpGuid)
+        changePasswordDenyEveryoneACE = New ActiveDirectoryAccessRule(everyone, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Deny, cpGuid)
+        changePasswordAllowSelfACE = New ActiveDirectoryAccessRule(self, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Allow, cpGuid)
+        changePasswordDenySelfACE = New ActiveDirectoryAccessRule(self, ActiveDirectoryRights.ExtendedRight, System.Security.AccessControl.AccessControlType.Deny, cpGuid)
 
 
         ' RemoveAccessRuleSpecific removes only an Allow rule that matches exactly. Each removal
         ' is followed by a matching Deny for Everyone and then for Self.
-        adsec.RemoveAccessRuleSpecific(changePasswordDenyACE)
-        adsec.AddAccessRule(cpDendAll)
-        adsec.RemoveAccessRuleSpecific(changePasswordAllowACE)
-        adsec.AddAccessRule(cpDendSelf)
+        adsec.RemoveAccessRuleSpecific(changePasswordAllowEveryoneACE)
+        adsec.AddAccessRule(changePasswordDenyEveryoneACE)
+        adsec.RemoveAccessRuleSpecific(changePasswordAllowSelfACE)
+        adsec.AddAccessRule(changePasswordDenySelfACE)
         ' The edited security descriptor is written only by CommitChanges.
         user.CommitChanges()
 
