@@ -1,8 +1,8 @@
 Imports System.DirectoryServices
 
 Public Class UserClass
-    Public Shared Function GetUName(ByVal DirectoryE As DirectoryEntry) As String
-        Return DirectoryE.Username
+    Public Shared Function GetUName(ByVal de As DirectoryEntry) As String
+        Return de.Username
     End Function
     ''' <summary>
     ''' Returns a new entry on every call, carrying fixed credentials. Searches rooted here bind
@@ -238,12 +238,12 @@ Public Class UserClass
 
         Try
             Dim directoryEntry As New DirectoryEntry("LDAP://CN=Users,DC=galdadex,DC=local")
-            Dim GG As DirectoryEntry
-            GG = directoryEntry.Children.Add("CN=" & sGroupName, "group")
+            Dim newGroup As DirectoryEntry
+            newGroup = directoryEntry.Children.Add("CN=" & sGroupName, "group")
 
-            GG.Properties("sAMAccountName").Value = sGroupName
+            newGroup.Properties("sAMAccountName").Value = sGroupName
 
-            GG.CommitChanges()
+            newGroup.CommitChanges()
         Catch ex As Exception
             Console.WriteLine(ex)
         End Try
@@ -683,32 +683,32 @@ Public Class UserClass
 
                 Dim eMDB As New DirectoryEntry(homeMdb)
 
-                Dim Edn As String = CStr(eMDB.Properties("distinguishedName").Value)
+                Dim mdbDN As String = CStr(eMDB.Properties("distinguishedName").Value)
 
                 ' Coger Exchange Home Server
-                Dim Es As String = CStr("LDAP://" & eMDB.Properties("msExchOwningServer").Value)
-                Dim Esd As New DirectoryEntry(Es)
-                Dim d2 As String
-                d2 = CStr(Esd.Properties("legacyExchangeDN").Value)
+                Dim homeServerPath As String = CStr("LDAP://" & eMDB.Properties("msExchOwningServer").Value)
+                Dim homeServer As New DirectoryEntry(homeServerPath)
+                Dim serverLegacyDN As String
+                serverLegacyDN = CStr(homeServer.Properties("legacyExchangeDN").Value)
 
                 ' Keeps legacyExchangeDN up to the first lowercase "cn=" and appends the recipient
                 ' part. Example: "/o=Org/ou=Grp/cn=Configuration/cn=Servers/cn=SRV" with alias
                 ' "jdoe" gives "/o=Org/ou=Grp/cn=Recipients/cn=jdoe". IndexOf is case-sensitive,
                 ' and with no "cn=" it returns -1, so Substring throws and the Catch only logs it.
-                Dim ed As String = d2.Substring(0, d2.IndexOf("cn=")) & "cn=Recipients/cn=" & [Alias]
+                Dim userLegacyDN As String = serverLegacyDN.Substring(0, serverLegacyDN.IndexOf("cn=")) & "cn=Recipients/cn=" & [Alias]
 
-                usr.Properties("homemdb").Value = Edn
-                usr.Properties("msExchHomeServerName").Value = d2
+                usr.Properties("homemdb").Value = mdbDN
+                usr.Properties("msExchHomeServerName").Value = serverLegacyDN
                 usr.Properties("mailNickName").Value = UName
-                usr.Properties("legacyExchangeDN").Value = ed
+                usr.Properties("legacyExchangeDN").Value = userLegacyDN
 
                 ' The three version and recipient-type attributes are written only when the home
                 ' server entry has msExchVersion. Otherwise the user gets no version at all.
-                If Esd.Properties.Contains("msExchVersion") Then
+                If homeServer.Properties.Contains("msExchVersion") Then
 
                     Console.WriteLine("entra")
 
-                    usr.Properties("msExchVersion").Value = Esd.Properties("msExchVersion").Value
+                    usr.Properties("msExchVersion").Value = homeServer.Properties("msExchVersion").Value
                     usr.Properties("msExchRecipientDisplayType").Value = 1073741824
                     usr.Properties("msExchRecipientTypeDetails").Value = 1
 
@@ -741,7 +741,7 @@ Public Class UserClass
     ''' The nickname changes only for users that already have a homemdb. Others are reported and
     ''' left alone.
     ''' </summary>
-    Public Shared Sub ModifyNickName(ByVal User As String, ByVal NicKName As String)
+    Public Shared Sub ModifyNickName(ByVal User As String, ByVal NickName As String)
 
         Dim user1 As DirectoryEntry = GetDirectoryEntry()
 
@@ -753,7 +753,7 @@ Public Class UserClass
         If userSearchResult IsNot Nothing Then
             Dim userEntry As New DirectoryEntry(userSearchResult.Path)
             If userEntry.Properties("homemdb").Value IsNot Nothing Then
-                userEntry.Properties("mailNickName").Value = NicKName
+                userEntry.Properties("mailNickName").Value = NickName
                 userEntry.CommitChanges()
 
             Else
