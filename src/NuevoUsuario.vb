@@ -19,11 +19,9 @@ Public Class NuevoUsuario
         'Boton siguiente
         'Pasa al panel de pasword
         If NamePanel.Visible = True Then
-            Dim userName As String
-            userName = LogonNameTextBox.Text
             ' The duplicate check runs before leaving the name page, so a taken logon name keeps
             ' the user on that page until it is changed.
-            If UserClass.UserExists(userName) Then
+            If UserClass.UserExists(LogonNameTextBox.Text) Then
                 MsgBox("El nombre de usuario ya existe en el dominio." + vbNewLine + "Elija otro e intentelo de nuevo.", MsgBoxStyle.Exclamation, "Nuevo usuario")
             Else
                 NamePanel.Dock = DockStyle.None
@@ -37,9 +35,7 @@ Public Class NuevoUsuario
                 'Crear usuario
                 CrearUsuario()
             Else
-                Dim sMensaje As String
-                sMensaje = "Las contraseñas no coinciden."
-                MsgBox(sMensaje, MsgBoxStyle.OkOnly, "Active Directory")
+                MsgBox("Las contraseñas no coinciden.", MsgBoxStyle.OkOnly, "Active Directory")
                 'Poner los textboxes a vacio
                 PasswordTextBox.Text = ""
                 ConfirmPasswordTextBox.Text = ""

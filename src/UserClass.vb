@@ -101,7 +101,7 @@ Public Class UserClass
     Private Sub SetPassword(ByVal dEntry As DirectoryEntry, ByVal sPassword As String)
         Dim arrParams(0) As Object
         arrParams(0) = sPassword
-        Dim oRet As Object = dEntry.Invoke("SetPassword", arrParams)
+        dEntry.Invoke("SetPassword", arrParams)
         dEntry.CommitChanges()
     End Sub
     Private Shared Sub EnableAccount(ByVal de As DirectoryEntry)
@@ -154,7 +154,7 @@ Public Class UserClass
             Next
 
             If groupFound = False Then
-                group.Invoke("Add", New Object() {deUser.Path.ToString()})
+                group.Invoke("Add", New Object() {deUser.Path})
             End If
 
             group.Close()
@@ -202,7 +202,7 @@ Public Class UserClass
             Dim oRoot As Object
             Dim oNewUser As Object
 
-            Dim strDomain As Object = "LDAP://CN=Users;DC=galdadex;DC=local"
+            Dim strDomain As String = "LDAP://CN=Users;DC=galdadex;DC=local"
 
             oRoot = GetObject(strDomain)
             oNewUser = oRoot.Create("User", "cn=" & sUserName)
@@ -219,7 +219,7 @@ Public Class UserClass
 
             Dim arrParams(0) As Object
             arrParams(0) = sPassword
-            Dim oRet As Object = user.Invoke("SetPassword", arrParams)
+            user.Invoke("SetPassword", arrParams)
             EnableAccount2(sUserName)
             oNewUser.SetInfo()
 
@@ -285,7 +285,7 @@ Public Class UserClass
             Next
 
             If groupFound = False Then
-                group.Invoke("Add", New Object() {deUser.Path.ToString()})
+                group.Invoke("Add", New Object() {deUser.Path})
             End If
 
             group.Close()
@@ -355,7 +355,7 @@ Public Class UserClass
                 Else
                     groupfound = True
 
-                    group.Invoke("Remove", New Object() {x.Path.ToString()})
+                    group.Invoke("Remove", New Object() {x.Path})
 
                     Exit For
                 End If
@@ -588,30 +588,25 @@ Public Class UserClass
 
         'CreateMailbox and MoveMailbox methods
 
-        Dim cn As Object
         Dim user As Object
-        Dim mailbox As Object
 
-        cn = UserName
         Dim domainServer As String = ";DC=galdadex;DC=local"
 
-        Dim sUserPath As Object = "LDAP://CN=" & cn & ";CN=Users" & domainServer
+        Dim sUserPath As String = "LDAP://CN=" & UserName & ";CN=Users" & domainServer
         user = GetObject(sUserPath)
-        mailbox = user
 
-        mailbox.CreateMailbox("CN=GaldadexOrganization (EXCHANGE),CN=Servers,CN=DOGUBEXA-TXS3KU,CN=First Storage Group,CN=MailBox Store(DOGUBEXA-TXS3KU),CN=Mailboxes,DC=galdadex,DC=local")
+        user.CreateMailbox("CN=GaldadexOrganization (EXCHANGE),CN=Servers,CN=DOGUBEXA-TXS3KU,CN=First Storage Group,CN=MailBox Store(DOGUBEXA-TXS3KU),CN=Mailboxes,DC=galdadex,DC=local")
         user.SetInfo()
 
 
         Dim im As New DirectoryEntry("LDAP://CN=" & UserName & ";CN=Users;DC=galdadex;DC=local")
-        Dim Alias1 As String = UserName
 
         ' The mailbox stores live in the configuration naming context. An empty string comes back
         ' when no mailbox store is found, and it is then written to HomeMDB as it is.
         Dim mdb As String = FindAnyMDB("CN=Configuration" & domainServer)
 
         im.Properties("HomeMDB").Value = mdb
-        im.Properties("mailNickname").Value = Alias1
+        im.Properties("mailNickname").Value = UserName
         im.Properties("mDBUseDefaults").Value = False ' Este es el campo que asigna el check
         im.CommitChanges()
 
@@ -632,7 +627,7 @@ Public Class UserClass
         ' The ADsDSOObject provider is what lets ADODB send LDAP queries.
         objConnection.Open("ADs Provider")
 
-        Dim strObjectPath As Object = "<LDAP://" & strConfigurationNC & ">;(objectCategory=msExchPrivateMDB);name,adspath;subtree"
+        Dim strObjectPath As String = "<LDAP://" & strConfigurationNC & ">;(objectCategory=msExchPrivateMDB);name,adspath;subtree"
 
         objCommand.ActiveConnection = objConnection
         objCommand.CommandText = strObjectPath
@@ -686,7 +681,7 @@ Public Class UserClass
                 Dim mdbDN As String = CStr(eMDB.Properties("distinguishedName").Value)
 
                 ' Coger Exchange Home Server
-                Dim homeServerPath As String = CStr("LDAP://" & eMDB.Properties("msExchOwningServer").Value)
+                Dim homeServerPath As String = "LDAP://" & eMDB.Properties("msExchOwningServer").Value
                 Dim homeServer As New DirectoryEntry(homeServerPath)
                 Dim serverLegacyDN As String
                 serverLegacyDN = CStr(homeServer.Properties("legacyExchangeDN").Value)
