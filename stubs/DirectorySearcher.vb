@@ -2,6 +2,7 @@
 ' directory server named by LDAP_SERVER.
 Imports System.Collections.ObjectModel
 Imports System.Text.RegularExpressions
+Imports Novell.Directory.Ldap
 
 Namespace System.DirectoryServices
     Public Enum SearchScope
@@ -24,7 +25,7 @@ Namespace System.DirectoryServices
 
         Public Function FindAll() As SearchResultCollection
             ' ADSI takes blanks between the parts of a filter, "(&(objectClass=user) (cn=x))"; Novell's parser does not.
-            Dim results = Server().Search(SearchRoot.Dn, SearchScope, Regex.Replace(Filter, "\)\s+", ")"), {"1.1"}, False)
+            Dim results = Server().Search(SearchRoot.Dn, SearchScope, Regex.Replace(Filter, "\)\s+", ")"), {LdapConnection.NO_ATTRS}, False)
             Dim found As New List(Of SearchResult)
             While results.hasMore()
                 found.Add(New SearchResult("LDAP://" & AdDn(results.next().DN)))

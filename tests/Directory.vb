@@ -90,12 +90,12 @@ Public Module Ldap
     ' A bind with the password succeeds; the connection is anonymous again after.
     Public Function CanBind(dn As String, password As String) As Boolean
         Try
-            Connect().Bind(3, dn, password)
+            Connect().Bind(LdapConnection.Ldap_V3, dn, password)
             Return True
         Catch e As LdapException
             Return False
         Finally
-            Connect().Bind(3, "", "")
+            Connect().Bind(LdapConnection.Ldap_V3, "", "")
         End Try
     End Function
 
