@@ -71,7 +71,7 @@ Public Class UserClass
         Return ss(ss.Length - 1)
     End Function
 
-#Region "1. Crear usuario y añadirlo a un grupo"
+#Region "Crear usuario y añadirlo a un grupo"
     Public Sub CreateAdAccount(ByVal sUserName As String, ByVal sPassword As String, ByVal sFirstName As String, ByVal sGroupName As String)
 
         Dim deUsers As DirectoryEntry
@@ -189,7 +189,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "2. Primero crear usuario, después crea grupo, después crea usuario y lo añade al grupo"
+#Region "Primero crear usuario, después crea grupo, después crea usuario y lo añade al grupo"
     ''' <summary>
     ''' Binds through ADSI late binding. Any failure, including one part-way through, is only
     ''' written to the console, so a user can remain created without a password.
@@ -295,7 +295,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "3. Eliminar usuario de un grupo"
+#Region "Eliminar usuario de un grupo"
     ''' <summary>
     ''' Members are compared by sAMAccountName with a case-sensitive &lt;&gt;. Only the first
     ''' matching membership is removed. A missing user is reported, but the group is still searched.
@@ -374,7 +374,7 @@ Public Class UserClass
 
 #End Region
 
-#Region "4. Desabilitar cuenta"
+#Region "Desabilitar cuenta"
     ''' <summary>
     ''' Searches by sAMAccountName over the subtree and acts on the first result only.
     ''' </summary>
@@ -400,7 +400,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "5. Eliminar usuario del AD"
+#Region "Eliminar usuario del AD"
 
     ''' <summary>
     ''' Children.Remove works only on a direct child of de. Only the first cn match is removed.
@@ -433,7 +433,7 @@ Public Class UserClass
 
 #End Region
 
-#Region "6. Eliminar grupo del AD"
+#Region "Eliminar grupo del AD"
 
     ''' <summary>
     ''' Only the first group with that cn is removed.
@@ -467,7 +467,7 @@ Public Class UserClass
 
 #End Region
 
-#Region "7. Desbloqueo de cuenta"
+#Region "Desbloqueo de cuenta"
     Public Sub UnlockUser(ByVal UserName As String)
 
 
@@ -499,7 +499,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "8. Mover usuario a otra ou"
+#Region "Mover usuario a otra ou"
     Public Sub MoveUser(ByVal UserName As String)
 
 
@@ -555,7 +555,7 @@ Public Class UserClass
 
     End Sub
 
-#Region "9. Eliminar un usuario de una OU"
+#Region "Eliminar un usuario de una OU"
     ''' <summary>
     ''' Removes the first cn match found under the given OU. The match must be a direct child of
     ''' that OU.
@@ -582,7 +582,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "10. Crear una cuenta de mail a un usuario el AD"
+#Region "Crear una cuenta de mail a un usuario el AD"
 
     Public Sub CreateUserMail(ByVal UserName As String)
 
@@ -730,7 +730,7 @@ Public Class UserClass
 
 #End Region
 
-#Region "11. Modificar NickName de usuario"
+#Region "Modificar NickName de usuario"
 
     ''' <summary>
     ''' The nickname changes only for users that already have a homemdb. Others are reported and
@@ -766,7 +766,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "12. Recuperar userDirectoryEntry de un usuario mediante su username"
+#Region "Recuperar userDirectoryEntry de un usuario mediante su username"
     ''' <summary>
     ''' Returns the first cn match. With no match, results(0) throws.
     ''' </summary>
@@ -785,7 +785,7 @@ Public Class UserClass
     End Function
 #End Region
 
-#Region "13. Deny change password"
+#Region "Deny change password"
     ''' <summary>
     ''' The given entry's security descriptor is changed and committed here.
     ''' </summary>
@@ -819,7 +819,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "14. User must change password at next logon"
+#Region "User must change password at next logon"
     ''' <summary>
     ''' The caller owns de.
     ''' </summary>
@@ -832,7 +832,7 @@ Public Class UserClass
     End Sub
 #End Region
 
-#Region "15. Password never expires"
+#Region "Password never expires"
     ''' <summary>
     ''' The caller owns de.
     ''' </summary>
